@@ -1,4 +1,4 @@
-<%@ Page Language="VB" MasterPageFile="masterpage.master" CodePage="65001" CodeFile="zLanguagelist.aspx.vb" Inherits="zLanguagelist" %>
+<%@ Page Language="VB" MasterPageFile="masterpage.master" CodePage="65001" CodeBehind="zLanguagelist.aspx.vb" Inherits="zLanguagelist" %>
 <asp:Content ID="Content" ContentPlaceHolderID="Content" Runat="Server">
 <% If ew_Empty(zLanguage.Export) Then %>
 <script language="JavaScript" type="text/javascript">

@@ -58,7 +58,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         ' Render the visible options of one side ("left", "right", or "" for both); a header
         ' writes empty cells, so that header and body cells line up
         Public Sub Render(ByVal part As String, Optional ByVal pos As String = "")
-            Dim arWrk As New ArrayList
+            Dim arWrk As New System.Collections.Generic.List(Of String)
             For Each oListOpt As cListOption In Items
                 If oListOpt.Visible AndAlso (pos = "" OrElse oListOpt.OnLeft = (pos = "left")) Then
                     Dim sBody As String = IIf(part = "header", "&nbsp;", oListOpt.Body)
@@ -66,7 +66,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
                     arWrk.Add("<" & Tag & sStyle & ">" & sBody & "</" & Tag & ">")
                 End If
             Next
-            ew_Write(String.Join(Separator, arWrk.ToArray(GetType(String))))
+            ew_Write(String.Join(Separator, arWrk))
         End Sub
     End Class
 
