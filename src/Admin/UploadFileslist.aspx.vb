@@ -618,8 +618,8 @@ Partial Public Class UploadFileslist
                     StartRec = (nPageNo - 1) * DisplayRecs + 1
                     If StartRec <= 0 Then
                         StartRec = 1
-                    ElseIf StartRec >= (TotalRecs - 1) \ DisplayRecs * DisplayRecs + 1 Then
-                        StartRec = (TotalRecs - 1) \ DisplayRecs * DisplayRecs + 1
+                    ElseIf StartRec >= ((TotalRecs - 1) \ DisplayRecs) * DisplayRecs + 1 Then
+                        StartRec = ((TotalRecs - 1) \ DisplayRecs) * DisplayRecs + 1
                     End If
                     UploadFiles.StartRecordNumber = StartRec
                 End If
@@ -633,12 +633,12 @@ Partial Public Class UploadFileslist
                 StartRec = 1 ' Reset start record counter
                 UploadFiles.StartRecordNumber = StartRec
             ElseIf StartRec > TotalRecs Then ' Avoid starting record > total records
-                ' With TotalRecs 0 this gives (0 - 1) \ 20 * 20 + 1 = 1, since integer division
+                ' With TotalRecs 0 this gives ((0 - 1) \ 20) * 20 + 1 = 1, since integer division
                 ' truncates toward zero, so an empty list starts at record 1.
-                StartRec = (TotalRecs - 1) \ DisplayRecs * DisplayRecs + 1 ' Point to last page first record
+                StartRec = ((TotalRecs - 1) \ DisplayRecs) * DisplayRecs + 1 ' Point to last page first record
                 UploadFiles.StartRecordNumber = StartRec
             ElseIf (StartRec - 1) Mod DisplayRecs <> 0 Then
-                StartRec = (StartRec - 1) \ DisplayRecs * DisplayRecs + 1 ' Point to page boundary
+                StartRec = ((StartRec - 1) \ DisplayRecs) * DisplayRecs + 1 ' Point to page boundary
                 UploadFiles.StartRecordNumber = StartRec
             End If
         End Sub
