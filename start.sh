@@ -45,9 +45,9 @@ wait_for() { # wait_for SECONDS COMMAND...: polls until COMMAND succeeds
 
 if [ "${NO_SQL:-}" != 1 ]; then
   mkdir -p "$(dirname "$DB_FILE")"
-  SQL_FILES=$SRC/App_Data/schema.sql
-  [ -f "$SEED_FILE" ] && SQL_FILES="$SQL_FILES $SEED_FILE"
-  dotnet "$SQL_DLL" "$SQL_PORT" "$DB_FILE" $SQL_FILES >"$RUN_DIR/sql.log" 2>&1 &
+  SQL_FILES=("$SRC/App_Data/schema.sql")
+  [ -f "$SEED_FILE" ] && SQL_FILES+=("$SEED_FILE")
+  dotnet "$SQL_DLL" "$SQL_PORT" "$DB_FILE" "${SQL_FILES[@]}" >"$RUN_DIR/sql.log" 2>&1 &
   PIDS="$PIDS $!"
   wait_for 60 grep -q "listening on" "$RUN_DIR/sql.log" || { cat "$RUN_DIR/sql.log" >&2; exit 1; }
 fi
@@ -76,7 +76,7 @@ http {
   client_max_body_size 50m;
   server {
     listen 127.0.0.1:$WEB_PORT;
-    root $SRC;
+    root "$SRC";
     location ~ ^/(bin|obj|App_Data)/|\.res\$ { return 403; }
     location ~* \.(gif|jpe?g|png|ico|css|js|htm|html)\$ { try_files \$uri =404; }
     location / {
@@ -91,7 +91,8 @@ CONF
 nginx -c "$RUN_DIR/nginx.conf" -e "$RUN_DIR/nginx-error.log" &
 PIDS="$PIDS $!"
 
-up() { code=$(curl -s -o /dev/null -w '%{http_code}' "http://127.0.0.1:$WEB_PORT/__ready"); [ "$code" != 000 ] && [ "$code" != 502 ]; }
+# nginx writes its pid file only once it holds the port, so another server's answer does not count
+up() { [ -s "$RUN_DIR/nginx.pid" ] || return 1; code=$(curl -s -o /dev/null -w '%{http_code}' "http://127.0.0.1:$WEB_PORT/__ready"); [ "$code" != 000 ] && [ "$code" != 502 ]; }
 wait_for 120 up || { cat "$RUN_DIR/mono.log" "$RUN_DIR/nginx-error.log" >&2; exit 1; }
 echo "site ready on http://127.0.0.1:$WEB_PORT/ (logs in $RUN_DIR)"
 wait -n || true

@@ -824,6 +824,7 @@ Partial Public Class zLanguagelist
                     LoadRowValues(OldRecordset) ' Load row values
                     Return True
                 End If
+                bLoadOldRecord = False ' No row has the key
             Else
                 OldRecordset = Nothing
             End If

@@ -32,6 +32,7 @@ Public Class ListTests
         Assert.Contains("<div>L01</div>", sHtml)
         Assert.Contains("<div>Description 1</div>", sHtml)
         Assert.Contains("<div>icon1.gif</div>", sHtml)
+        Assert.Contains("<div>Fish &amp; &lt;Chips&gt;</div>", sHtml)
         ' Option cells line up with the data columns: 4 data + 3 option cells in header and row
         Dim sHeader As String = Regex.Match(sHtml, "<tr class=""ewTableHeader"">(.*?)<tbody>", RegexOptions.Singleline).Groups(1).Value
         Dim sRow As String = Regex.Match(sHtml, "<tr onmouseover=.*?</tr>", RegexOptions.Singleline).Value
@@ -78,6 +79,8 @@ Public Class ListTests
         Assert.Equal("41-45/45", Range(Site.GetHtml(client, "zLanguagelist.aspx?pageno=9")))
         Assert.Equal("21-40/45", Range(Site.GetHtml(client, "zLanguagelist.aspx?start=25")))
         Assert.Equal("1-20/45", Range(Site.GetHtml(client, "zLanguagelist.aspx?pageno=0")))
+        Site.GetHtml(client, "zLanguagelist.aspx?start=41")
+        Assert.Equal("1-20/45", Range(Site.GetHtml(client, "zLanguagelist.aspx?start=3000000000")))
     End Sub
 
     <Fact>

@@ -26,6 +26,8 @@ Public Class SecurityTests
     Public Sub LoginWithoutKeptUrlGoesToLanguageList()
         Dim resp As HttpResponseMessage = Site.PostLogin(Site.NewClient(), "admin", "admin")
         Assert.EndsWith("zLanguagelist.aspx", resp.Headers.Location.ToString())
+        ' User names match without regard to case, as on SQL Server
+        Assert.Equal(HttpStatusCode.Found, Site.PostLogin(Site.NewClient(), "ADMIN", "admin").StatusCode)
     End Sub
 
     <Theory>
@@ -44,7 +46,7 @@ Public Class SecurityTests
     <Fact>
     Public Sub RememberMeCookieLogsInANewSession()
         Dim cookies As New CookieContainer()
-        Site.PostLogin(Site.NewClient(cookies), "lister", "secret", True)
+        Site.PostLogin(Site.NewClient(cookies), "cook", "fish&chips", True)
         Dim remembered As New CookieContainer()
         For Each c As Cookie In cookies.GetAllCookies()
             If c.Name <> "ASP.NET_SessionId" Then remembered.Add(c)
@@ -52,10 +54,9 @@ Public Class SecurityTests
         Assert.Equal(1, remembered.Count)
         Site.GetHtml(Site.NewClient(remembered), "zLanguagelist.aspx")
 
-        ' Without "remember me" no cookie is kept
-        Dim plain As New CookieContainer()
-        Site.PostLogin(Site.NewClient(plain), "lister", "secret")
-        Assert.All(plain.GetAllCookies(), Sub(c) Assert.Equal("ASP.NET_SessionId", c.Name))
+        ' A later login without "remember me" drops the cookie
+        Site.PostLogin(Site.NewClient(cookies), "lister", "secret")
+        Assert.All(cookies.GetAllCookies(), Sub(c) Assert.Equal("ASP.NET_SessionId", c.Name))
     End Sub
 
     <Fact>

@@ -83,14 +83,17 @@ Partial Public Class login
                 Message = Language.Phrase("EnterPassword")
             ElseIf Security.ValidateUser(Username, sPassword) Then
 
-                ' Remember me: AutoLogin reads this cookie
+                ' Remember me: AutoLogin reads this cookie (values URL-encoded, as the cookie keeps
+                ' them raw); without it, an earlier login's cookie is dropped
+                Dim cookie As New System.Web.HttpCookie(EW_SESSION_PREFIX & "AutoLogin")
                 If ew_NotEmpty(ew_Post("rememberme")) Then
-                    Dim cookie As New System.Web.HttpCookie(EW_SESSION_PREFIX & "AutoLogin")
-                    cookie("username") = Username
-                    cookie("password") = sPassword
+                    cookie("username") = System.Web.HttpUtility.UrlEncode(Username)
+                    cookie("password") = System.Web.HttpUtility.UrlEncode(sPassword)
                     cookie.Expires = DateTime.Today.AddDays(365)
-                    System.Web.HttpContext.Current.Response.Cookies.Add(cookie)
+                Else
+                    cookie.Expires = DateTime.Today.AddDays(-1)
                 End If
+                System.Web.HttpContext.Current.Response.Cookies.Add(cookie)
                 Dim sLastUrl As String = Security.LastUrl
                 If ew_Empty(sLastUrl) Then sLastUrl = "zLanguagelist.aspx"
                 System.Web.HttpContext.Current.Response.Redirect(sLastUrl)

@@ -117,10 +117,12 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         Return Not ew_Empty(value)
     End Function
 
-    ' Integer value, 0 when not a number
+    ' Integer value, 0 when not a number or out of the Integer range
     Public Shared Function ew_ConvertToInt(ByVal value As Object) As Integer
         If ew_Empty(value) OrElse Not IsNumeric(value) Then Return 0
-        Return CInt(Fix(CDbl(value)))
+        Dim dValue As Double = Fix(CDbl(value))
+        If dValue < Integer.MinValue OrElse dValue > Integer.MaxValue Then Return 0
+        Return CInt(dValue)
     End Function
 
     ' Case-insensitive comparison

@@ -22,7 +22,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         ' Log in from the cookie that a "remember me" login set
         Public Sub AutoLogin()
             Dim cookie As System.Web.HttpCookie = System.Web.HttpContext.Current.Request.Cookies(EW_SESSION_PREFIX & "AutoLogin")
-            If cookie IsNot Nothing Then ValidateUser(cookie("username"), cookie("password"))
+            If cookie IsNot Nothing Then ValidateUser(System.Web.HttpUtility.UrlDecode(cookie("username")), System.Web.HttpUtility.UrlDecode(cookie("password")))
         End Sub
 
         ' Keep the URL asked for, for the login page to return to

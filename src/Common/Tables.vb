@@ -52,11 +52,11 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             End Set
         End Property
 
-        ' View value for a list cell
+        ' View value for a list cell, as HTML text
         Public ReadOnly Property ListViewValue() As String
             Get
                 If ew_Empty(ViewValue) Then Return "&nbsp;"
-                Return Convert.ToString(ViewValue)
+                Return System.Web.HttpUtility.HtmlEncode(Convert.ToString(ViewValue))
             End Get
         End Property
 
