@@ -241,8 +241,7 @@ Class Session
             End If
             Return w.ToArray()
         Catch ex As Exception
-            w.ErrorToken(ex.Message)
-            w.Done(If(rpc, &HFE, &HFD), 2, 0, 0)
+            w.Write(ErrorReply(ex.Message, rpc)) ' after any result sets already written
             Return w.ToArray()
         End Try
     End Function
