@@ -853,7 +853,7 @@ Partial Public Class zLanguagelist
             zLanguage.LanguageID.CellCssStyle = "white-space: nowrap;"
 
             ' Field view values are set only for view rows (RowType 1).
-            If zLanguage.RowType = 1 Then ' View row
+            If zLanguage.RowType = EW_ROWTYPE_VIEW Then ' View row
 
                 ' LanguageName
                 zLanguage.LanguageName.ViewValue = zLanguage.LanguageName.CurrentValue
@@ -954,7 +954,7 @@ Partial Public Class zLanguagelist
             End If
 
             ' Call Row Rendered event (not for the aggregate init row)
-            If zLanguage.RowType <> 6 Then
+            If zLanguage.RowType <> EW_ROWTYPE_AGGREGATEINIT Then
                 zLanguage.Row_Rendered()
             End If
         End Sub

@@ -1,7 +1,7 @@
 Imports System.Net
 
 '
-' Printer-friendly view and downloads (job 6)
+' Printer-friendly view and downloads
 '
 <Collection("Site")>
 Public Class ExportTests

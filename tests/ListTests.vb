@@ -1,7 +1,7 @@
 Imports Microsoft.Data.Sqlite
 
 '
-' The three list pages (jobs 3 to 5): rows, paging, page size, sorting, messages
+' The three list pages: rows, paging, page size, sorting, messages
 '
 <Collection("Site")>
 Public Class ListTests

@@ -1,7 +1,7 @@
 Imports System.Net
 
 '
-' Log in (job 1) and access control on the list pages (job 2)
+' Log in and access control on the list pages
 '
 <Collection("Site")>
 Public Class SecurityTests

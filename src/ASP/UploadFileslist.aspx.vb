@@ -116,9 +116,9 @@ Public Class UploadFileslist
                         __w.Write(""" width=""16"" height=""16"" border=""0""></td>" & vbCrLf & vbTab)
                     End If
                     __w.Write(vbCrLf & "<!--current page number-->" & vbCrLf & vbTab & "<td><input type=""text"" name=""")
-                    __w.Write("pageno")
+                    __w.Write(ew_PageNoName)
                     __w.Write(""" id=""")
-                    __w.Write("pageno")
+                    __w.Write(ew_PageNoName)
                     __w.Write(""" value=""")
                     __w.Write(UploadFiles_list.Pager.CurrentPage)
                     __w.Write(""" size=""4"" /></td>" & vbCrLf & "<!--next page button-->" & vbCrLf & vbTab)
@@ -194,9 +194,9 @@ Public Class UploadFileslist
                     __w.Write(vbCrLf & vbTab & vbTab & "<td>&nbsp;&nbsp;&nbsp;&nbsp;</td>" & vbCrLf & vbTab & vbTab & "<td><table border=""0"" cellspacing=""0"" cellpadding=""0""><tr><td>")
                     __w.Write(Language.Phrase("RecordsPerPage"))
                     __w.Write("&nbsp;</td><td>" & vbCrLf & "<input type=""hidden"" id=""t"" name=""t"" value=""UploadFiles"" />" & vbCrLf & "<select name=""")
-                    __w.Write("RecPerPage")
+                    __w.Write(ew_RecPerPage)
                     __w.Write(""" id=""")
-                    __w.Write("RecPerPage")
+                    __w.Write(ew_RecPerPage)
                     __w.Write(""" onchange=""this.form.submit();"" class=""aspnetmaker"">" & vbCrLf & "<option value=""20""")
                     ' Only the option equal to DisplayRecs gets "selected". Any other page size
                     ' leaves none marked, and the browser then shows the first option.
@@ -305,7 +305,7 @@ Public Class UploadFileslist
             ' The table's row type and attributes are set and one row is rendered before the loop.
             ' Each record then resets its attributes at the top of the loop, so no record inherits
             ' values from the previous one.
-            UploadFiles.RowType = 6
+            UploadFiles.RowType = EW_ROWTYPE_AGGREGATEINIT
             UploadFiles.ResetAttrs()
             UploadFiles_list.RenderRow()
             UploadFiles_list.RowCnt = 0
@@ -329,7 +329,7 @@ Public Class UploadFileslist
                         ' Read above it.
                         UploadFiles_list.LoadRowValues(UploadFiles_list.Recordset)
                     End If
-                    UploadFiles.RowType = 1
+                    UploadFiles.RowType = EW_ROWTYPE_VIEW
                     ' Each data row gets mouse-over, mouse-out and click handlers for the
                     ' highlight and select classes named on the table.
                     ew_SetAttr(UploadFiles.RowAttrs, New String(,) {{"onmouseover", "ew_MouseOver(event, this);"}, {"onmouseout", "ew_MouseOut(event, this);"}, {"onclick", "ew_Click(event, this);"}})
@@ -438,9 +438,9 @@ Public Class UploadFileslist
                             __w.Write(""" width=""16"" height=""16"" border=""0""></td>" & vbCrLf & vbTab)
                         End If
                         __w.Write(vbCrLf & "<!--current page number-->" & vbCrLf & vbTab & "<td><input type=""text"" name=""")
-                        __w.Write("pageno")
+                        __w.Write(ew_PageNoName)
                         __w.Write(""" id=""")
-                        __w.Write("pageno")
+                        __w.Write(ew_PageNoName)
                         __w.Write(""" value=""")
                         __w.Write(UploadFiles_list.Pager.CurrentPage)
                         __w.Write(""" size=""4"" /></td>" & vbCrLf & "<!--next page button-->" & vbCrLf & vbTab)
@@ -510,9 +510,9 @@ Public Class UploadFileslist
                         __w.Write(vbCrLf & vbTab & vbTab & "<td>&nbsp;&nbsp;&nbsp;&nbsp;</td>" & vbCrLf & vbTab & vbTab & "<td><table border=""0"" cellspacing=""0"" cellpadding=""0""><tr><td>")
                         __w.Write(Language.Phrase("RecordsPerPage"))
                         __w.Write("&nbsp;</td><td>" & vbCrLf & "<input type=""hidden"" id=""t"" name=""t"" value=""UploadFiles"" />" & vbCrLf & "<select name=""")
-                        __w.Write("RecPerPage")
+                        __w.Write(ew_RecPerPage)
                         __w.Write(""" id=""")
-                        __w.Write("RecPerPage")
+                        __w.Write(ew_RecPerPage)
                         __w.Write(""" onchange=""this.form.submit();"" class=""aspnetmaker"">" & vbCrLf & "<option value=""20""")
                         If UploadFiles_list.DisplayRecs = 20 Then __w.Write(" selected=""selected""")
                         __w.Write(">20</option>" & vbCrLf & "<option value=""50""")

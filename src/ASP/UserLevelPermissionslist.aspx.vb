@@ -128,9 +128,9 @@ Namespace ASP
                             __w.Write(""" width=""16"" height=""16"" border=""0""></td>" & vbCrLf & vbTab)
                         End If
                         __w.Write(vbCrLf & "<!--current page number-->" & vbCrLf & vbTab & "<td><input type=""text"" name=""")
-                        __w.Write("pageno")
+                        __w.Write(ew_PageNoName)
                         __w.Write(""" id=""")
-                        __w.Write("pageno")
+                        __w.Write(ew_PageNoName)
                         __w.Write(""" value=""")
                         __w.Write(UserLevelPermissions_list.Pager.CurrentPage)
                         __w.Write(""" size=""4"" /></td>" & vbCrLf & "<!--next page button-->" & vbCrLf & vbTab)
@@ -207,9 +207,9 @@ Namespace ASP
                         ' This hidden field sends the table name with the page-size submit,
                         ' alongside RecPerPage.
                         __w.Write("&nbsp;</td><td>" & vbCrLf & "<input type=""hidden"" id=""t"" name=""t"" value=""UserLevelPermissions"" />" & vbCrLf & "<select name=""")
-                        __w.Write("RecPerPage")
+                        __w.Write(ew_RecPerPage)
                         __w.Write(""" id=""")
-                        __w.Write("RecPerPage")
+                        __w.Write(ew_RecPerPage)
                         ' Changing the page size submits the pager form at once.
                         __w.Write(""" onchange=""this.form.submit();"" class=""aspnetmaker"">" & vbCrLf & "<option value=""20""")
                         ' Only 20, 50 and 100 can be chosen. If DisplayRecs is any other value,
@@ -339,7 +339,7 @@ Namespace ASP
                 End If
                 ' RenderRow runs once with row type 6 after an attribute reset, before any data
                 ' row is read.
-                UserLevelPermissions.RowType = 6
+                UserLevelPermissions.RowType = EW_ROWTYPE_AGGREGATEINIT
                 UserLevelPermissions.ResetAttrs()
                 UserLevelPermissions_list.RenderRow()
                 UserLevelPermissions_list.RowCnt = 0
@@ -368,7 +368,7 @@ Namespace ASP
                         Else
                             UserLevelPermissions_list.LoadRowValues(UserLevelPermissions_list.Recordset)
                         End If
-                        UserLevelPermissions.RowType = 1
+                        UserLevelPermissions.RowType = EW_ROWTYPE_VIEW
                         ' The hover and click handlers go into RowAttrs after the reset. Setting
                         ' them before the reset would wipe them.
                         AspNetMaker9_Travel_System_Centralized.ew_SetAttr(UserLevelPermissions.RowAttrs, New String(,) {{"onmouseover", "ew_MouseOver(event, this);"}, {"onmouseout", "ew_MouseOut(event, this);"}, {"onclick", "ew_Click(event, this);"}})
@@ -470,9 +470,9 @@ Namespace ASP
                                 __w.Write(""" width=""16"" height=""16"" border=""0""></td>" & vbCrLf & vbTab)
                             End If
                             __w.Write(vbCrLf & "<!--current page number-->" & vbCrLf & vbTab & "<td><input type=""text"" name=""")
-                            __w.Write("pageno")
+                            __w.Write(ew_PageNoName)
                             __w.Write(""" id=""")
-                            __w.Write("pageno")
+                            __w.Write(ew_PageNoName)
                             __w.Write(""" value=""")
                             __w.Write(UserLevelPermissions_list.Pager.CurrentPage)
                             __w.Write(""" size=""4"" /></td>" & vbCrLf & "<!--next page button-->" & vbCrLf & vbTab)
@@ -542,9 +542,9 @@ Namespace ASP
                             __w.Write(vbCrLf & vbTab & vbTab & "<td>&nbsp;&nbsp;&nbsp;&nbsp;</td>" & vbCrLf & vbTab & vbTab & "<td><table border=""0"" cellspacing=""0"" cellpadding=""0""><tr><td>")
                             __w.Write(Language.Phrase("RecordsPerPage"))
                             __w.Write("&nbsp;</td><td>" & vbCrLf & "<input type=""hidden"" id=""t"" name=""t"" value=""UserLevelPermissions"" />" & vbCrLf & "<select name=""")
-                            __w.Write("RecPerPage")
+                            __w.Write(ew_RecPerPage)
                             __w.Write(""" id=""")
-                            __w.Write("RecPerPage")
+                            __w.Write(ew_RecPerPage)
                             __w.Write(""" onchange=""this.form.submit();"" class=""aspnetmaker"">" & vbCrLf & "<option value=""20""")
                             If UserLevelPermissions_list.DisplayRecs = 20 Then __w.Write(" selected=""selected""")
                             __w.Write(">20</option>" & vbCrLf & "<option value=""50""")

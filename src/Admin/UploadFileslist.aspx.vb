@@ -719,7 +719,7 @@ Partial Public Class UploadFileslist
             UploadFiles.Row_Rendering()
 
             ' Field view values are set only for view rows (RowType 1).
-            If UploadFiles.RowType = 1 Then ' View row
+            If UploadFiles.RowType = EW_ROWTYPE_VIEW Then ' View row
 
                 ' Upload
                 UploadFiles.zUpload.ViewValue = UploadFiles.zUpload.CurrentValue
@@ -741,7 +741,7 @@ Partial Public Class UploadFileslist
             End If
 
             ' Call Row Rendered event (not for the aggregate init row)
-            If UploadFiles.RowType <> 6 Then
+            If UploadFiles.RowType <> EW_ROWTYPE_AGGREGATEINIT Then
                 UploadFiles.Row_Rendered()
             End If
         End Sub

@@ -721,7 +721,7 @@ Partial Public Class UserLevelPermissionslist
             UserLevelPermissions.Row_Rendering()
 
             ' Field view values are set only for view rows (RowType 1).
-            If UserLevelPermissions.RowType = 1 Then ' View row
+            If UserLevelPermissions.RowType = EW_ROWTYPE_VIEW Then ' View row
 
                 ' UserLevelID
                 UserLevelPermissions.UserLevelID.ViewValue = UserLevelPermissions.UserLevelID.CurrentValue
@@ -752,7 +752,7 @@ Partial Public Class UserLevelPermissionslist
             End If
 
             ' Call Row Rendered event (not for the aggregate init row)
-            If UserLevelPermissions.RowType <> 6 Then
+            If UserLevelPermissions.RowType <> EW_ROWTYPE_AGGREGATEINIT Then
                 UserLevelPermissions.Row_Rendered()
             End If
         End Sub
